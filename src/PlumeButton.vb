@@ -86,7 +86,7 @@ Public Class PlumeButton
         FileSpec = "Plume.shp"
 
         Dim otherfile As String
-        otherfile = "c:\vsmkgs\vsmktab.txt"
+        otherfile = "c:\vsmkgs\VSMKTab.TXT"
         Dim pUID As New UID
         pUID.Value = "{52353152-891A-11D0-BEC6-00805F7C4268}"
         strfile = "C:\vsmkgs\" & FileSpec
@@ -139,11 +139,10 @@ Public Class PlumeButton
                 ' same level become one polygon.
                 goalStr = Convert.ToDouble(currentRow1(0))
                 fld1 = Convert.ToDouble(currentRow1(0))
-                ' Multiple reading, reading until the EndOfData.
-                Do Until textFieldParser1.EndOfData
-                    ' Read the next line.
+                ' Multiple reading, until ReadFields returns Nothing past the last row.
+                Do Until currentRow1 Is Nothing
+                    fld1 = Convert.ToDouble(currentRow1(0))
                     If goalStr = fld1 Then
-                        fld1 = Convert.ToDouble(currentRow1(0))
                         x = Convert.ToDouble(currentRow1(1))
                         y = Convert.ToDouble(currentRow1(2))
                         points(j) = New Point
@@ -163,7 +162,6 @@ Public Class PlumeButton
                         goalStr = fld1
                         Concen = Concen + 1
                         mCollection = New Polygon
-                        currentRow1 = textFieldParser1.ReadFields
                     End If
 
                 Loop
@@ -292,8 +290,7 @@ errHand:
         pMxDoc = My.ArcMap.Document
 
         ' The Access workspace factory is created by ProgID at run time to open Vsmoke.mdb.
-        wrkspc = System.Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-        pWorkspaceFactory = Activator.CreateInstance(wrkspc)
+        pWorkspaceFactory = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
         pWorkspace = pWorkspaceFactory.OpenFromFile("C:\vsmkgs\Vsmoke.mdb", 0)
         pFeatureWorkspace = pWorkspace
         pTable = pFeatureWorkspace.OpenTable("Cat_AQI_PM_Hourly")
