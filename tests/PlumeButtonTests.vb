@@ -34,4 +34,12 @@ Public Class PlumeButtonTests
         Assert.True(File.Exists("c:/vsmkgs/Plume.shp"))
         Assert.True(File.Exists("c:/vsmkgs/Plume1.shp"))
     End Sub
+
+    <Fact>
+    Sub AFailedPressKeepsTheTable()
+        Host.Start()
+        File.WriteAllText("c:/vsmkgs/VSMKTab.TXT", "Contours" & vbLf & "PM,X,Y" & vbLf & "12,east,north" & vbLf)
+        Program.Run("press SELVIBEX_VSMKGSAddin_PlumeButton")
+        Assert.True(File.Exists("c:/vsmkgs/VSMKTab.TXT"))
+    End Sub
 End Class
