@@ -276,7 +276,6 @@ errHand:
         Dim pWorkspaceFactory As IWorkspaceFactory
         Dim IdColor As Long
         Dim thisString As String
-        Dim wrkspc As Type
 
         uvr = New UniqueValueRenderer
         uvr.FieldCount = 1
