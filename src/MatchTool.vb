@@ -55,7 +55,7 @@ ErrorHandler:
         'Create coodinate points in XY
         Dim pDoc As IMxDocument
         pDoc = My.ArcMap.Application.Document
-        If pDoc.CurrentLocation.IsEmpty = True Then Exit Sub
+        If pDoc.CurrentLocation.IsEmpty = True Then FileClose(FileNumber) : Exit Sub
         Dim pClone As IClone
         pClone = pDoc.CurrentLocation
         ' Work on a copy so that projecting it leaves the document's current location
@@ -94,6 +94,7 @@ ErrorHandler:
         result = Shell("C:\vsmkgs\smoke.exe", 1)
         Exit Sub
 ErrorHandler:
+        FileClose(FileNumber)
         MsgBox("Error in Match_tool_MouseDown")
 
     End Sub
