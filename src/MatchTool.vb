@@ -18,7 +18,7 @@ Public Class MatchTool
 
 
     Protected Overrides Sub OnUpdate()
-        Me.Enabled = (My.ArcMap.Application Is Nothing) = False
+        Me.Enabled = My.ArcMap.Application IsNot Nothing
         ' This call decides the final Enabled value.
         Me.Enabled = MatchTool_Enabled()
     End Sub
@@ -89,9 +89,8 @@ ErrorHandler:
         'Start the GUI for the WRF model that will match run settings
         If Len(Dir("c:\vsmkgs\VSMKTab.TXT")) > 0 Then Kill("c:\vsmkgs\VSMKTab.TXT")
         Dim result As Object
-        ' Style 1 shows the window normally with focus. Shell returns as soon as the program
-        ' starts and does not wait for it to finish.
-        result = Shell("C:\vsmkgs\smoke.exe", 1)
+        ' Shell returns as soon as the program starts and does not wait for it to finish.
+        result = Shell("C:\vsmkgs\smoke.exe", AppWinStyle.NormalFocus)
         Exit Sub
 ErrorHandler:
         FileClose(FileNumber)
