@@ -100,12 +100,12 @@ Public Class PlumeButton
             FileSpec = "Plume" & index & ".shp"
 
         Loop
-        Dim pNewWorkspaceFacto As IWorkspaceFactory
+        Dim pNewWorkspaceFactory As IWorkspaceFactory
         Dim pWorkspace As IFeatureWorkspace
-        pNewWorkspaceFacto = New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory
+        pNewWorkspaceFactory = New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory
         ' The folder is the shapefile workspace, and FileSpec becomes the class and file name
         ' inside it.
-        pWorkspace = pNewWorkspaceFacto.OpenFromFile("c:\vsmkgs\", 0)
+        pWorkspace = pNewWorkspaceFactory.OpenFromFile("c:\vsmkgs\", 0)
         pFClass = pWorkspace.CreateFeatureClass(FileSpec, pFields, pUID, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
 
         mCollection = New Polygon
@@ -253,12 +253,12 @@ errHand:
         On Error GoTo errHand
 
         Dim i As Integer
-        Dim s2 As Long
+        Dim PMValue As Long
         Dim pRgbColor As IRgbColor
         Dim valueString As String
         Dim uvr As IUniqueValueRenderer
         Dim pMxDoc As IMxDocument
-        Dim NewColor As Integer
+        Dim NewTransparency As Integer
         Dim pFeatureClass As IFeatureClass
         Dim fieldIndex As Integer
         Dim pFeatureCursor As IFeatureCursor
@@ -301,21 +301,21 @@ errHand:
         pRow = pCursor.NextRow
 
         Do While Not pFeature Is Nothing
-            s2 = pFeature.Value(pFeatureClass.FindField("PM"))
+            PMValue = pFeature.Value(pFeatureClass.FindField("PM"))
             Dim LagVal As Double
             LagVal = 0
             Do While Not pRow Is Nothing
                 ' A row matches when its previous row's bound is below PM and its own bound is at
                 ' least PM. With bounds 12 and 35, PM 20 takes the second row. Rows must be
                 ' ascending, and a PM of 0 or less matches none.
-                If s2 > LagVal And s2 <= pRow.Value(1) Then
+                If PMValue > LagVal And PMValue <= pRow.Value(1) Then
                     pSimpleFillSymbol = New ESRI.ArcGIS.Display.SimpleFillSymbol
                     pRgbColor.RGB = RGB(pRow.Value(3), pRow.Value(4), pRow.Value(5))
                     pSimpleFillSymbol.Color = pRgbColor
                     uvr.AddValue(pFeature.Value(pFeatureClass.FindField("PM")), "Air quality Index", pSimpleFillSymbol)
                     thisString = pRow.Value(2)
-                    uvr.Label(s2) = thisString
-                    NewColor = pRow.Value(6)
+                    uvr.Label(PMValue) = thisString
+                    NewTransparency = pRow.Value(6)
                 End If
                 LagVal = pRow.Value(1)
                 pRow = pCursor.NextRow
@@ -331,9 +331,8 @@ errHand:
 
         If TypeOf SomeLayer Is ILayerEffects Then
             pLayerEffects = SomeLayer
-            ' NewColor holds the transparency of the last matched row, and it is applied to the
-            ' whole layer.
-            pLayerEffects.Transparency = NewColor
+            ' NewTransparency is the last matched row's, and it is applied to the whole layer.
+            pLayerEffects.Transparency = NewTransparency
         End If
         SomeLayer.Renderer = uvr
         pMxDoc.ActiveView.ContentsChanged()
