@@ -53,7 +53,7 @@ Public Class PlumeButton
         Dim j As Long
 
         pFields = New Fields
-        fieldsEdit = CType(pFields, IFieldsEdit)
+        fieldsEdit = pFields
         ' FieldCount must be set before Field(0) and Field(1) can be assigned.
         fieldsEdit.FieldCount = 2
 
